@@ -78,6 +78,26 @@ Public Class FormJobTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData("北京", "")>
+    <InlineData("火星", "未找到此地点：火星")>
+    Public Sub CompassByPlaceName(ByVal place As String, ByVal message As String)
+        Using form As frmNSP = ShowForm()
+            ActAsRegistered(form)
+            Click(form.mnuSelectLLL)
+            form.tbLocName.Text = place
+            If message = "" Then
+                Assert.Equal("", Click(form.mnuShowNSP))
+                Assert.Equal({116.4, 39.9}, {Val(form.tbLocLog.Text), Val(form.tbLocLat.Text)})
+                Assert.True(form.plShowNSP.Visible)
+                AssertSunOnEllipse(form)
+            Else
+                Assert.Contains(message, Click(form.mnuShowNSP))
+                Assert.False(form.plShowNSP.Visible)
+            End If
+        End Using
+    End Sub
+
     <Fact>
     Public Sub HelpShowsTheInstructions()
         Using form As frmNSP = ShowForm()
