@@ -21,9 +21,9 @@ Public Class ClassGISTests
         Assert.Equal(0, Bearing(30, 20, 30, -10), 6)
     End Sub
 
-    ' Each row takes one of the eight quadrant branches: sun east or west, location north or
-    ' south of the sun's great circle, longitudes near (or wrapped past 270°) or far apart. The
-    ' last two rows wrap past 270° and sit on the 90° meridian.
+    ' Each of the first eight rows takes one of the eight quadrant branches: sun east or west,
+    ' location north or south of the sun's great circle, longitudes near or far apart. The last
+    ' two rows wrap past 270° and sit on the 90° meridian.
     <Theory>
     <InlineData(30, 20, 0, 40)>
     <InlineData(30, 20, 0, -10)>

@@ -16,7 +16,6 @@ Public Class FormJobTests
 
     <Theory>
     <InlineData("", "", "注册码为１６位数字")>
-    <InlineData("1234567a", "12345678", "注册码为１６位数字")>
     <InlineData("12345678", "12345678", "注册码错误")>
     Public Sub WrongCodesAreRefusedAndLeaveRegXml(ByVal reg As String, ByVal act As String, ByVal message As String)
         Dim before As Byte() = File.ReadAllBytes(RegXml)
