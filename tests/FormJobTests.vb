@@ -77,23 +77,28 @@ Public Class FormJobTests
         End Using
     End Sub
 
-    <Theory>
-    <InlineData("北京", "")>
-    <InlineData("火星", "未找到此地点：火星")>
-    Public Sub CompassByPlaceName(ByVal place As String, ByVal message As String)
+    Private Shared Function AskPlace(ByVal form As frmNSP, ByVal place As String) As String
+        ActAsRegistered(form)
+        Click(form.mnuSelectLLL)
+        form.tbLocName.Text = place
+        Return Click(form.mnuShowNSP)
+    End Function
+
+    <Fact>
+    Public Sub CompassByPlaceNameFillsTheCoordinates()
         Using form As frmNSP = ShowForm()
-            ActAsRegistered(form)
-            Click(form.mnuSelectLLL)
-            form.tbLocName.Text = place
-            If message = "" Then
-                Assert.Equal("", Click(form.mnuShowNSP))
-                Assert.Equal({116.4, 39.9}, {Val(form.tbLocLog.Text), Val(form.tbLocLat.Text)})
-                Assert.True(form.plShowNSP.Visible)
-                AssertSunOnEllipse(form)
-            Else
-                Assert.Contains(message, Click(form.mnuShowNSP))
-                Assert.False(form.plShowNSP.Visible)
-            End If
+            Assert.Equal("", AskPlace(form, "北京"))
+            Assert.Equal({116.4, 39.9}, {Val(form.tbLocLog.Text), Val(form.tbLocLat.Text)})
+            Assert.True(form.plShowNSP.Visible)
+            AssertSunOnEllipse(form)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownPlaceNameIsRefused()
+        Using form As frmNSP = ShowForm()
+            Assert.Contains("未找到此地点：火星", AskPlace(form, "火星"))
+            Assert.False(form.plShowNSP.Visible)
         End Using
     End Sub
 
