@@ -9,7 +9,8 @@ Public Class ClassGIS
         ' about -3.25.
         TimeStamp = -2.7979069 + -0.45710815 * Math.Pow(DayOfYear, 1) + 0.0010823261 * Math.Pow(DayOfYear, 2) + 0.00010173673 * Math.Pow(DayOfYear, 3) + -1.9805041E-07 * Math.Pow(DayOfYear, 4) + -1.2326737E-08 * Math.Pow(DayOfYear, 5) + 1.1359854E-10 * Math.Pow(DayOfYear, 6) + -4.2121527E-13 * Math.Pow(DayOfYear, 7) + 7.2731806E-16 * Math.Pow(DayOfYear, 8) + -4.8483461E-19 * Math.Pow(DayOfYear, 9)
         ' "/" is floating division, so 12:30 UTC gives 12.5. Seconds are ignored.
-        LocalTime = DateTime.UtcNow.Hour + DateTime.UtcNow.Minute / 60
+        Dim UtcNow As DateTime = DateTime.UtcNow
+        LocalTime = UtcNow.Hour + UtcNow.Minute / 60
         EqualTime = LocalTime + (TimeStamp / 60)
         ' Each hour from noon is 15 degrees. At 06:00 with zero correction this gives 90.
         GetVelLongitude = Math.Round((12 - EqualTime) * 15, 2)
@@ -37,9 +38,9 @@ Public Class ClassGIS
                 GetNSDeg = Deg2Rad(0)
             Else : End If
         ElseIf Math.Abs(Vellongitude) = (((2 * Math.PI) / 2) - Math.Abs(LocLongitude)) And Vellongitude * LocLongitude <= 0 Then
-            If Vellongitude < 0 Then
+            If VelLatitude + LocLatitude < 0 Then
                 GetNSDeg = Deg2Rad(180)
-            ElseIf Vellongitude > 0 Then
+            ElseIf VelLatitude + LocLatitude > 0 Then
                 GetNSDeg = Deg2Rad(0)
             Else : End If
         ElseIf LocLongitude <> Deg2Rad(90) And LocLongitude <> Deg2Rad(-90) And Vellongitude <> LocLongitude And Math.Abs(Vellongitude) <> (((2 * Math.PI) / 2) - Math.Abs(LocLongitude)) Then

@@ -29,7 +29,7 @@ Partial Public Class frmNSP
                 ' Only the day of year reaches the sun-position calls. The label below records
                 ' when the result was computed.
                 Dim dblNSD As Double = objGIS.GetNSDeg(EarthR, objGIS.Deg2Rad(objGIS.GetVelLongitude(CType(Now.DayOfYear, Int16))), objGIS.Deg2Rad(objGIS.GetVelLatitude(CType(Now.DayOfYear, Int16))), objGIS.Deg2Rad(Val(tbLocLog.Text)), objGIS.Deg2Rad(Val(tbLocLat.Text)))
-                lblNSD.Text = "计算于：" & Now.Hour & "时" & Now.Minute & "分"
+                lblNSD.Text = "计算于：" & Now.ToString("H时m分")
                 ' Example with the designer sizes 172x177: center (86, 88.5), x radius 86-16 = 70,
                 ' y radius 88.5-32-16 = 40.5. This keeps the sun icon inside the panel and below
                 ' the north pin.

@@ -21,6 +21,12 @@ Public Class ClassGISTests
         Assert.Equal(0, Bearing(30, 20, 30, -10), 6)
     End Sub
 
+    <Fact>
+    Public Sub OppositeMeridianCrossesTheNearerPole()
+        Assert.Equal(180, Bearing(180, -20, 0, -60), 6)
+        Assert.Equal(0, Bearing(-180, 20, 0, 60), 6)
+    End Sub
+
     ' Each of the first eight rows takes one of the eight quadrant branches: sun east or west,
     ' location north or south of the sun's great circle, longitudes near or far apart. The last
     ' two rows wrap past 270° and sit on the 90° meridian.
