@@ -37,13 +37,13 @@ Public Class ClassGIS
             ElseIf VelLatitude > LocLongitude Then
                 GetNSDeg = Deg2Rad(0)
             Else : End If
-        ElseIf Math.Abs(Vellongitude) = (((2 * Math.PI) / 2) - Math.Abs(LocLongitude)) And Vellongitude * LocLongitude <= 0 Then
+        ElseIf Math.Abs(Vellongitude) = (Math.PI - Math.Abs(LocLongitude)) And Vellongitude * LocLongitude <= 0 Then
             If VelLatitude + LocLatitude < 0 Then
                 GetNSDeg = Deg2Rad(180)
             ElseIf VelLatitude + LocLatitude > 0 Then
                 GetNSDeg = Deg2Rad(0)
             Else : End If
-        ElseIf LocLongitude <> Deg2Rad(90) And LocLongitude <> Deg2Rad(-90) And Vellongitude <> LocLongitude And Math.Abs(Vellongitude) <> (((2 * Math.PI) / 2) - Math.Abs(LocLongitude)) Then
+        ElseIf LocLongitude <> Deg2Rad(90) And LocLongitude <> Deg2Rad(-90) And Vellongitude <> LocLongitude And Math.Abs(Vellongitude) <> (Math.PI - Math.Abs(LocLongitude)) Then
             Dim LX, LC, LD1, LS, LD2, LP As Double
             ' LX is the distance from the sun point to the plane of the location's meridian (y =
             ' x·tan L).
@@ -84,7 +84,7 @@ Public Class ClassGIS
                 End If
             End If
 
-        ElseIf (LocLongitude = Deg2Rad(90) Or LocLongitude = Deg2Rad(-90)) And Vellongitude <> LocLongitude And Math.Abs(Vellongitude) <> ((2 * Math.PI) / 2) - Math.Abs(LocLongitude) Then
+        ElseIf (LocLongitude = Deg2Rad(90) Or LocLongitude = Deg2Rad(-90)) And Vellongitude <> LocLongitude And Math.Abs(Vellongitude) <> Math.PI - Math.Abs(LocLongitude) Then
 
             Dim LX, LC, LD1, LS, LD2, LP As Double
             ' On the ±90° meridian the plane is x = 0, so the distance is |x| alone.
