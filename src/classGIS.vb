@@ -4,14 +4,14 @@ Public Class ClassGIS
     ''' correction. GetNSDeg takes radians, so convert with Deg2Rad first.
     ''' </summary>
     Public Function GetVelLongitude(ByVal DayOfYear As Short) As Double
-        Dim TimeStamp, LocalTime, EqualTime As Double
+        Dim TimeCorrection, UtcTime, EqualTime As Double
         ' Ninth-degree polynomial in the day of year giving a correction in minutes. Day 1 gives
         ' about -3.25.
-        TimeStamp = -2.7979069 + -0.45710815 * Math.Pow(DayOfYear, 1) + 0.0010823261 * Math.Pow(DayOfYear, 2) + 0.00010173673 * Math.Pow(DayOfYear, 3) + -1.9805041E-07 * Math.Pow(DayOfYear, 4) + -1.2326737E-08 * Math.Pow(DayOfYear, 5) + 1.1359854E-10 * Math.Pow(DayOfYear, 6) + -4.2121527E-13 * Math.Pow(DayOfYear, 7) + 7.2731806E-16 * Math.Pow(DayOfYear, 8) + -4.8483461E-19 * Math.Pow(DayOfYear, 9)
+        TimeCorrection = -2.7979069 + -0.45710815 * Math.Pow(DayOfYear, 1) + 0.0010823261 * Math.Pow(DayOfYear, 2) + 0.00010173673 * Math.Pow(DayOfYear, 3) + -1.9805041E-07 * Math.Pow(DayOfYear, 4) + -1.2326737E-08 * Math.Pow(DayOfYear, 5) + 1.1359854E-10 * Math.Pow(DayOfYear, 6) + -4.2121527E-13 * Math.Pow(DayOfYear, 7) + 7.2731806E-16 * Math.Pow(DayOfYear, 8) + -4.8483461E-19 * Math.Pow(DayOfYear, 9)
         ' "/" is floating division, so 12:30 UTC gives 12.5. Seconds are ignored.
         Dim UtcNow As DateTime = DateTime.UtcNow
-        LocalTime = UtcNow.Hour + UtcNow.Minute / 60
-        EqualTime = LocalTime + (TimeStamp / 60)
+        UtcTime = UtcNow.Hour + UtcNow.Minute / 60
+        EqualTime = UtcTime + (TimeCorrection / 60)
         ' Each hour from noon is 15 degrees. At 06:00 with zero correction this gives 90.
         GetVelLongitude = Math.Round((12 - EqualTime) * 15, 2)
         Return GetVelLongitude
