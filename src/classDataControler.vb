@@ -1,7 +1,7 @@
 Public Class classDataControler
     Public Function XMLLoader(ByVal XmlPath As String) As DataTable
         Dim LDataSet As New DataSet
-        Dim LDataTable As New DataTable
+        Dim LDataTable As DataTable
         LDataSet.ReadXml(XmlPath)
         ' Returns Nothing if the file has no "LLL" table.
         LDataTable = LDataSet.Tables("LLL")
@@ -12,7 +12,6 @@ Public Class classDataControler
         Dim LDataSet As New DataSet
         Dim LDataTable As DataTable
         LDataSet.ReadXml(XmlPath)
-        LDataTable = New DataTable
         ' Only the first row is changed. Every table of the DataSet is written back to the same
         ' file.
         LDataTable = LDataSet.Tables("LLL")
