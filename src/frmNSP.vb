@@ -327,7 +327,7 @@ restart:
         End If
         ' The pins are placed on every Load, whichever panel was chosen.
         pbNorthPin.Left = CType(plShowNSP.Width / 2 - pbNorthPin.Width / 2, Integer)
-        pbNorthPin.Top = CType(plShowNSP.Top, Integer)
+        pbNorthPin.Top = plShowNSP.Top
         pbCenter.Left = CType(plShowNSP.Width / 2 - pbCenter.Width / 2, Integer)
         pbCenter.Top = CType(plShowNSP.Height / 2 - pbCenter.Height / 2, Integer)
     End Sub
